@@ -6,13 +6,14 @@ Module Module1
 
     Sub Main()
         Dim strdir As String = Reflection.Assembly.GetExecutingAssembly().Location
-        ' Cutting after the last backslash keeps the folder path with its trailing separator.
-        If InStr(strdir, "\") > 0 Then
-            strdir = Left(strdir, InStrRev(strdir, "\"))
+        ' Cutting after the last directory separator keeps the folder path with its trailing separator.
+        If InStr(strdir, Path.DirectorySeparatorChar) > 0 Then
+            strdir = Left(strdir, InStrRev(strdir, Path.DirectorySeparatorChar))
         End If
         If Directory.Exists(strdir) Then
             Try
                 Dim lst As String() = Directory.GetFiles(strdir, "Quran_Sureh*.txt")
+                Array.Sort(lst)
                 ' This is a relative path, so it resolves against the current working directory,
                 ' not the scanned folder.
                 Dim f3 As String = "Nahj" & ".txt"
