@@ -24,7 +24,7 @@ Module Module1
                     For Each f1 In lst
                         s3.WriteLine(Path.GetFileName(f1))
                         Dim str As String = File.ReadAllText(f1)
-                        str = Replace(Replace(str, vbLf & vbCr, vbCrLf), vbTab, " ")
+                        str = Replace(RegularExpressions.Regex.Replace(str, vbCrLf & "|" & vbLf & vbCr, vbCrLf), vbTab, " ")
                         s3.Write(str & "-" & vbCrLf)
                     Next
                 End Using

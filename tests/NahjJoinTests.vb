@@ -9,7 +9,7 @@ Public Class NahjJoinTests
     Private Function Run() As Integer
         Dim app As String = Directory.CreateDirectory(Path.Combine(Root, "app")).FullName
         File.Copy(Path.Combine(AppContext.BaseDirectory, "../../../../src/bin/Debug/net48/NahjJoin.exe"), Path.Combine(app, "NahjJoin.exe"))
-        File.WriteAllText(Path.Combine(app, "Quran_Sureh2.txt"), "two")
+        File.WriteAllText(Path.Combine(app, "Quran_Sureh2.txt"), "t" & vbCrLf & vbCrLf & "wo")
         File.WriteAllText(Path.Combine(app, "Quran_Sureh1.txt"), "بسم" & vbTab & "الله" & vbLf & vbCr & "one")
         Using p As Process = Process.Start(New ProcessStartInfo("mono", Path.Combine(app, "NahjJoin.exe")) With {.WorkingDirectory = Work})
             For i = 1 To 60
@@ -25,7 +25,7 @@ Public Class NahjJoinTests
     Sub JoinsChaptersInOrderIntoNahjTxt()
         Assert.Equal(0, Run())
         Assert.Equal("Quran_Sureh1.txt" & Environment.NewLine & "بسم الله" & vbCrLf & "one-" & vbCrLf &
-                     "Quran_Sureh2.txt" & Environment.NewLine & "two-" & vbCrLf, File.ReadAllText(Path.Combine(Work, "Nahj.txt")))
+                     "Quran_Sureh2.txt" & Environment.NewLine & "t" & vbCrLf & vbCrLf & "wo-" & vbCrLf, File.ReadAllText(Path.Combine(Work, "Nahj.txt")))
     End Sub
 
     <Fact>
